@@ -83,12 +83,12 @@ Public Class mFrmH8423NE
 
         If gobjCommDB.pfc共通開始(Nothing) = False Then
             MsgBox("プログラム開始できませんでした。強制終了いたします。")
-            Exit Sub
+            End
         End If
         'DB接続
         If gobjCommDB.pfcDBOpen() = False Then
             MsgBox("データベースに接続できませんでした。強制終了いたします。")
-            Exit Sub
+            End
         End If
         ' The lookup objects share gobjCommDB's single connection, so the database must be open
         ' before these assignments.
@@ -591,7 +591,7 @@ Public Class mFrmH8423NE
                             With gobjSiire
                                 .sub_Clear_All()
                                 .mudtSIIRE(0).mintKAISYA = gintIni会社
-                                .mudtSIIRE(0).mintCD = gdtbCSV.Rows(intCountd).Item("SIIRE")
+                                .mudtSIIRE(0).mintCD = int相手先
                                 If .fnc仕入先_get() = True Then
                                     gobjSITZ.TmintCYOUAI(int明細エラーキー) = .mudtSIIRE(0).mintCYOUAI
                                 Else
