@@ -18,7 +18,10 @@ Friend Module FormDriver
                 AddHandler tmr.Tick, AddressOf AnswerDialog
                 tmr.Start()
                 Try
-                    ' A new start of the program gets new shared objects from the module.
+                    ' A new start of the program: the module's objects and table as its initializer leaves them.
+                    Messages.Clear()
+                    Answers.Clear()
+                    gdtbCSV = Nothing
                     gobjCommDB = New clsCommDB.mclsCommDB
                     gobjTanto = New clsTANTO.mclsTANTO
                     gobjPassWord = New cls共通.mFrmPassWord
@@ -26,6 +29,7 @@ Friend Module FormDriver
                     frm.Show()
                     test(frm)
                     If Not frm.IsDisposed Then frm.Close()
+                    Application.DoEvents()
                 Catch ex As Exception
                     err = ex
                 End Try
@@ -49,8 +53,8 @@ Friend Module FormDriver
                End Sub
     End Function
 
-    Friend Function Click(ByVal result As DialogResult) As Action(Of Form)
-        Return Sub(dlg) Descendants(dlg).OfType(Of Button).First(Function(btn) btn.DialogResult = result).PerformClick()
+    Friend Function Click(ByVal strButton As String) As Action(Of Form)
+        Return Sub(dlg) Descendants(dlg).OfType(Of Button).First(Function(btn) btn.Text = strButton).PerformClick()
     End Function
 
     Private Function Descendants(ByVal ctl As Control) As IEnumerable(Of Control)
@@ -62,6 +66,6 @@ Friend Module FormDriver
         If dlg Is Nothing Then Return
         Dim fldText As FieldInfo = dlg.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
         If fldText IsNot Nothing Then Messages.Add(fldText.GetValue(dlg))
-        If Answers.Count > 0 Then Answers.Dequeue()(dlg) Else Click(DialogResult.OK)(dlg)
+        If Answers.Count > 0 Then Answers.Dequeue()(dlg) Else Click("OK")(dlg)
     End Sub
 End Module
