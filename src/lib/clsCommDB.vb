@@ -45,7 +45,7 @@ Namespace clsCommDB
 
         Public mstrPATH As String
         Public Xml初期設定 As New cls初期設定
-        Public mcnnMate As New OracleConnection
+        Public mcnnMate As OracleConnection
         Public mintSYSDATE As Integer
         Public mintSYSDATE_Time As Integer
         Public mintSirtzSEQ_888 As Integer

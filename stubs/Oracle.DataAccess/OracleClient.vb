@@ -7,25 +7,11 @@ Imports Npgsql
 Namespace Oracle.DataAccess.Client
 
     Public Class OracleConnection
-        Implements IDisposable
         Friend ReadOnly mcnn As NpgsqlConnection
-
-        Public Sub New()
-            mcnn = New NpgsqlConnection()
-        End Sub
 
         Public Sub New(ByVal connectionString As String)
             mcnn = New NpgsqlConnection(connectionString)
         End Sub
-
-        Public Property ConnectionString As String
-            Get
-                Return mcnn.ConnectionString
-            End Get
-            Set(value As String)
-                mcnn.ConnectionString = value
-            End Set
-        End Property
 
         Public Sub Open()
             mcnn.Open()
@@ -38,14 +24,10 @@ Namespace Oracle.DataAccess.Client
         Public Function BeginTransaction() As OracleTransaction
             Return New OracleTransaction(mcnn.BeginTransaction())
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            mcnn.Dispose()
-        End Sub
     End Class
 
     Public Class OracleTransaction
-        Friend ReadOnly mtrn As NpgsqlTransaction
+        Private ReadOnly mtrn As NpgsqlTransaction
 
         Friend Sub New(ByVal trn As NpgsqlTransaction)
             mtrn = trn
@@ -53,10 +35,6 @@ Namespace Oracle.DataAccess.Client
 
         Public Sub Commit()
             mtrn.Commit()
-        End Sub
-
-        Public Sub Rollback()
-            mtrn.Rollback()
         End Sub
     End Class
 
@@ -69,30 +47,9 @@ Namespace Oracle.DataAccess.Client
         End Sub
 
         Public Sub New(ByVal cmdText As String, ByVal conn As OracleConnection)
-            CommandText = cmdText
-            Connection = conn
+            mcmd.CommandText = Regex.Replace(cmdText, "(\w+)\.NEXTVAL", "nextval('$1')", RegexOptions.IgnoreCase)
+            mcmd.Connection = conn.mcnn
         End Sub
-
-        Public Property CommandText As String
-            Get
-                Return mcmd.CommandText
-            End Get
-            Set(value As String)
-                mcmd.CommandText = Regex.Replace(value, "(\w+)\.NEXTVAL", "nextval('$1')", RegexOptions.IgnoreCase)
-            End Set
-        End Property
-
-        Public WriteOnly Property Connection As OracleConnection
-            Set(value As OracleConnection)
-                mcmd.Connection = value.mcnn
-            End Set
-        End Property
-
-        Public WriteOnly Property Transaction As OracleTransaction
-            Set(value As OracleTransaction)
-                mcmd.Transaction = value.mtrn
-            End Set
-        End Property
 
         Public Function ExecuteNonQuery() As Integer
             Return mcmd.ExecuteNonQuery()
