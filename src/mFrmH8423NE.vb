@@ -628,6 +628,12 @@ Public Class mFrmH8423NE
                             dec仕入個数期間 = 0
                             dec課税対象金額期間 = 0
                             dec消費税期間 = 0
+                            dec課税対象金額 = 0
+                            dec消費税 = 0
+                            dec課税対象金額_500 = 0
+                            dec消費税_500 = 0
+                            dec課税対象金額_800 = 0
+                            dec消費税_800 = 0
 
                             '連番取得
                             If gobjCommDB.pfcGetSirtzSEQ_888() < 0 Then

@@ -34,6 +34,8 @@ Public Class ImportTests
         For Each strTable In {"SITZT", "SIPRT"}
             Assert.Equal("101-999-11 102-999-22", Scalar("SELECT STRING_AGG(DENP || '-' || GYO || '-' || CYOUAI, ' ' ORDER BY DENP) FROM " & strTable))
         Next
+        ' Slip 102 holds only the SIRTAX 1 product, so none of slip 101's tax totals may carry over.
+        Assert.Equal("0.000 -1206.000 -1206.000", Scalar("SELECT SZEI_TAISYO_D || ' ' || UZEI_TAISYO_D || ' ' || SZEI_TAISYO_K FROM SITZT WHERE DENP = 102"))
         Dim objTAX As New cls共通.mclsTAX
         Assert.Equal(objTAX.GetPriceWithTax(100.5D, 10, 0, 1), CDec(Scalar("SELECT DKINS FROM SITZM WHERE DENP = 101 AND GYO = 1")))
         Assert.Equal(objTAX.GetPriceWithTax(100.5D, 8, 0, 1), CDec(Scalar("SELECT DKINS FROM SITZM WHERE DENP = 101 AND GYO = 2")))
