@@ -141,7 +141,7 @@ Public Class mFrmH8423NE
             gint端数処理 = objSystm.mudtSYSTM(0).mintHASU
             gintMAX伝票行 = 100
             If 0 < objSystm.mudtSYSTM(0).mintSIDENGYO Then
-                gintMAX伝票行 = objSystm.mudtSYSTM(0).mintIDDENGYO
+                gintMAX伝票行 = objSystm.mudtSYSTM(0).mintSIDENGYO
             End If
         Else
             MsgBox("システム設定の取得に失敗しました。")
@@ -227,6 +227,9 @@ Public Class mFrmH8423NE
         CntHP.mcntHP_NAME(8) = (Format(glngIni担当者, "####0"))
         Do While CLng(CntHP.mcntHP_NAME(8)) <= 0
             Call subTANTO_Get(False)
+            ' Nothing on this screen changes the staff number, so it ends here as Load does.
+            MsgBox("担当者が設定されていません。強制終了いたします。")
+            End
         Loop
 
         CntHP.mcntHP_Disp()
@@ -384,7 +387,7 @@ Public Class mFrmH8423NE
         objTAX = New cls共通.mclsTAX()
 
         '表示データの確認
-        If gdtbCSV.Rows.Count = 0 Then
+        If gdtbCSV Is Nothing OrElse gdtbCSV.Rows.Count = 0 Then
             MsgBox("仕入データが読み込まれていません。")
             Exit Sub
         End If
@@ -975,9 +978,9 @@ Public Class mFrmH8423NE
             '仕入データ登録
             gobjSITZ.gintMax = intCounts
             ' gintMax is set to the detail count before the detail inserts and to the slip count
-            ' before the total inserts. Each later insert runs only when the one before it
-            ' returned True.
-            If gobjSITZ.FncSITZM_InSert配列() = True Then
+            ' before the total inserts. The first insert runs only when every lookup and sequence
+            ' fetch succeeded, and each later one only when the one before it returned True.
+            If bool確定OK = True AndAlso gobjSITZ.FncSITZM_InSert配列() = True Then
                 gobjSITZ.gintMax = intSudle
                 If gobjSITZ.FncSITZT_InSert配列() = True Then
                 Else
@@ -1070,6 +1073,7 @@ Public Class mFrmH8423NE
             gdtbCSV.Rows.Clear()
 
         Else
+            gobjSITZ.mtrnOracle.Rollback()
             MsgBox("JX仕入取込処理が異常終了しました。")
             gobjCommDB.psbログ出力("JX仕入取込処理が異常終了しました。 ")
             CntFP.mcntFPstrMsg = "JX仕入取込処理が異常終了終了しました。"
@@ -1129,7 +1133,9 @@ Public Class mFrmH8423NE
                 strLine = System.IO.File.ReadAllLines(strFileName, encoding)
                 ' 64 * 2 is the 128-byte record length. A file without line breaks is one long
                 ' line, so 1,280 bytes gives 10 records as the progress-bar maximum.
-                intCount = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(strLine(0)) \ (64 * 2)
+                If strLine.Length > 0 Then
+                    intCount = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(strLine(0)) \ (64 * 2)
+                End If
 
             Else
                 MsgBox("取込ファイルが存在しません")

@@ -71,4 +71,21 @@ Public Class ImportTests
         End Try
         Assert.Equal(0L, Scalar("SELECT COUNT(*) FROM SITZM"))
     End Sub
+
+    ' Supplier 9999 is not in the master: that run ends undone, and the next one starts afresh.
+    <Fact>
+    Sub F12RunsAgainAfterAFailedLookup()
+        RunForm(Sub(frm)
+                    For Each strFile In {JxFile("JX_NOSIIRE.DAT", B(501, 10, 9999), D(1, 4900000000011)), JxFile("JX_AGAIN.DAT", B(502, 10, 1001), D(1, 4900000000011))}
+                        Answers.Enqueue(ChooseFile(strFile))
+                        Press(frm, Keys.F4)
+                        Answers.Enqueue(Click("Yes"))
+                        Press(frm, Keys.F12)
+                    Next
+                    Assert.Contains("JX仕入取込処理が異常終了しました。", Messages)
+                End Sub)
+        For Each strTable In {"SITZM", "SITZT", "SIPRM", "SIPRT"}
+            Assert.Equal("502", Scalar("SELECT STRING_AGG(DISTINCT DENP::TEXT, ' ') FROM " & strTable))
+        Next
+    End Sub
 End Class

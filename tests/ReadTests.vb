@@ -22,6 +22,8 @@ Public Class ReadTests
                     Press(frm, Keys.F4)
                     Assert.Null(gdtbCSV)
                     Assert.Equal("リストの読込がに失敗しました。", frm.CntFP.mcntFPstrMsg)
+                    Press(frm, Keys.F12)
+                    Assert.Equal({"仕入データが読み込まれていません。"}, Messages)
                 End Sub)
     End Sub
 End Class

@@ -25,15 +25,16 @@ Public Class StartTests
         End Try
     End Sub
 
-    ' The program itself, with settings it can't read or a database it can't reach: it says so and,
-    ' once the user presses Enter, ends at once, leaving its settings as they were.
+    ' The program itself, with settings it can't read, a database it can't reach or no staff number:
+    ' it says so and, once the user presses Enter, ends at once, leaving its settings as they were.
     <Theory>
-    <InlineData("<cls初期設定>")>
-    <InlineData("Port=1;")>
-    Sub StartEndsWhenItCannotStart(ByVal strBreak As String)
+    <InlineData("</cls初期設定>", "")>
+    <InlineData("Host=", "Port=1;Host=")>
+    <InlineData("<Xml担当者>1<", "<Xml担当者>0<")>
+    Sub StartEndsWhenItCannotStart(ByVal strFind As String, ByVal strReplace As String)
         Dim strFile As String = Path.Combine(Application.StartupPath, "初期設定.xml")
         Dim strKeep As String = File.ReadAllText(strFile)
-        Dim strSettings As String = If(strBreak.StartsWith("<"), strBreak, strKeep.Replace("Host=", strBreak & "Host="))
+        Dim strSettings As String = strKeep.Replace(strFind, strReplace)
         File.WriteAllText(strFile, strSettings)
         Try
             Using prc As Process = Process.Start(New ProcessStartInfo("mono", Path.Combine(Application.StartupPath, "H8424NE.exe")) With {.UseShellExecute = False})

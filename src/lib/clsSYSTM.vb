@@ -6,7 +6,6 @@ Namespace clsSYSTM
         Public mintKAISYA As Integer
         Public mintHASU As Integer
         Public mintSIDENGYO As Integer
-        Public mintIDDENGYO As Integer
     End Structure
 
     ''' <summary>
@@ -23,13 +22,12 @@ Namespace clsSYSTM
 
         ' mudtSYSTM(0).mintKAISYA の会社のシステム設定を取得する
         Public Function fncシステム_get() As Boolean
-            Using cmd As New OracleCommand("SELECT HASU, SIDENGYO, IDDENGYO FROM SYSTM WHERE KAISYA = :KAISYA", mcnnMate)
+            Using cmd As New OracleCommand("SELECT HASU, SIDENGYO FROM SYSTM WHERE KAISYA = :KAISYA", mcnnMate)
                 cmd.Parameters.Add("KAISYA", mudtSYSTM(0).mintKAISYA)
                 Using rdr = cmd.ExecuteReader()
                     If Not rdr.Read() Then Return False
                     mudtSYSTM(0).mintHASU = rdr("HASU")
                     mudtSYSTM(0).mintSIDENGYO = rdr("SIDENGYO")
-                    mudtSYSTM(0).mintIDDENGYO = rdr("IDDENGYO")
                 End Using
             End Using
             Return True

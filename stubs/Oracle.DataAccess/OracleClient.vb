@@ -36,6 +36,10 @@ Namespace Oracle.DataAccess.Client
         Public Sub Commit()
             mtrn.Commit()
         End Sub
+
+        Public Sub Rollback()
+            mtrn.Rollback()
+        End Sub
     End Class
 
     Public Class OracleCommand
