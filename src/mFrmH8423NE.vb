@@ -46,7 +46,7 @@ Public Class mFrmH8423NE
     ''' It then shuts down the shared connection and clears the global objects, which must not be
     ''' used after this point.
     ''' </summary>
-    Private Sub mFrmH1205MT_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub mFrmH8423NE_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
 
         gobjCommDB.Xml初期設定.Xml担当者 = Format(ModH8403NE_Main.glngIni担当者, "####0")
         gobjCommDB.Xml初期設定.Xml担当Level = Format(ModH8403NE_Main.gintIni担当Level, "0")
@@ -64,7 +64,7 @@ Public Class mFrmH8423NE
     ''' Reads the settings, opens the shared Oracle connection, and loads the system settings and
     ''' the save folder before the form is shown.
     ''' </summary>
-    Private Sub mFrmH1205MT_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub mFrmH8423NE_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ModH8403NE_Main.gstrVER = "Ver " & Me.ProductVersion
 
@@ -168,7 +168,7 @@ Public Class mFrmH8423NE
 
     End Sub
 
-    Private Sub FrmH1205MT_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub mFrmH8423NE_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         CntHP.mcntHP_Init()
         CntFP.mcntFP_Init()
 
@@ -265,7 +265,7 @@ Public Class mFrmH8423NE
         mblnChk_Cancel = False
     End Sub
 
-    Private Sub FrmH1205MT_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub mFrmH8423NE_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' Keys.F1 is 112, so subtracting 111 maps F1 to 1 through F24 to 24. This is the numbering
         ' used by F終了, F中止 and the other key constants.
         If e.KeyCode >= System.Windows.Forms.Keys.F1 And e.KeyCode <= System.Windows.Forms.Keys.F24 Then
@@ -274,7 +274,7 @@ Public Class mFrmH8423NE
         End If
     End Sub
 
-    Private Sub FrmH1205MT_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
+    Private Sub mFrmH8423NE_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
         e.Handled = True
     End Sub
 
@@ -425,20 +425,20 @@ Public Class mFrmH8423NE
         Dim dec消費税_800 As Decimal = 0
         Dim dec消費税 As Decimal = 0
         Dim dec消費税期間 As Decimal = 0
-        Dim intEararFlag As Integer = 0
+        Dim intErrorFlag As Integer = 0
         Dim int店舗 As Integer = 0
         Dim int相手先 As Integer = 0
         Dim int処理日 As Integer = 0
         Dim int変換区分 As Integer = 0
         Dim intCountd As Integer = 0
         Dim intCounts As Integer = 0
-        Dim intSudle As Integer = 0
-        Dim intJan As Integer = 0
+        Dim int伝票数 As Integer = 0
+        Dim int日付 As Integer = 0
         Dim strMessage As String = ""
         Dim uTaxInfo As clsTAXMF.TaxInfo
         Dim uTaxInfoD As clsTAXMF.TaxInfo
-        Dim txt_Name As String '書き込みファイル名
-        Dim txt_No As Integer
+        Dim strFilePath As String '読込ファイル(フルパス)
+        Dim intFile As Integer
 
         '処理中件数設定
         With CntFP
@@ -456,7 +456,7 @@ Public Class mFrmH8423NE
         For intCountd = 0 To gdtbCSV.Rows.Count - 1
             '登録データ数の確認
             If gdtbCSV.Rows(intCountd).Item("FLAG") = 1 Then
-                intSudle += 1
+                int伝票数 += 1
                 intCounts += 1
 
             Else
@@ -475,7 +475,7 @@ Public Class mFrmH8423NE
 
             With gobjSITZ
 
-                .SubSITZT_配列_ReDim(intSudle)
+                .SubSITZT_配列_ReDim(int伝票数)
                 .SubSITZM_配列_ReDim(intCounts)
 
 
@@ -838,8 +838,8 @@ Public Class mFrmH8423NE
                             ' A missing product is skipped rather than treated as fatal. The key
                             ' steps back so the next row reuses the slot, and the detail arrays
                             ' shrink by one so intCounts keeps matching the entries built.
-                            ' intEararFlag turns the final success message into a warning.
-                            intEararFlag = 1
+                            ' intErrorFlag turns the final success message into a warning.
+                            intErrorFlag = 1
                             intCounts = intCounts - 1
                             ' Calls the form's own SubSITZM_配列_ReDim, which resizes gobjSITZ's Mm
                             ' arrays directly.
@@ -856,7 +856,7 @@ Public Class mFrmH8423NE
                         ' once the next slip's first row has already arrived.
                         int伝票No = gdtbCSV.Rows(intCountd).Item("DENP")
                         int店舗 = gdtbCSV.Rows(intCountd).Item("TENPO")
-                        intJan = gdtbCSV.Rows(intCountd).Item("HDATE")
+                        int日付 = gdtbCSV.Rows(intCountd).Item("HDATE")
                         int相手先 = gdtbCSV.Rows(intCountd).Item("SIIRE")
                         int処理日 = gdtbCSV.Rows(intCountd).Item("NDATE")
 
@@ -981,7 +981,7 @@ Public Class mFrmH8423NE
             ' before the total inserts. The first insert runs only when every lookup and sequence
             ' fetch succeeded, and each later one only when the one before it returned True.
             If bool確定OK = True AndAlso gobjSITZ.FncSITZM_InSert配列() = True Then
-                gobjSITZ.gintMax = intSudle
+                gobjSITZ.gintMax = int伝票数
                 If gobjSITZ.FncSITZT_InSert配列() = True Then
                 Else
                     bool確定OK = False
@@ -995,7 +995,7 @@ Public Class mFrmH8423NE
             If bool確定OK = True Then
                 gobjSITZ.gintMax = intCounts
                 If gobjSITZ.FncSIPRM_Insert配列() = True Then
-                    gobjSITZ.gintMax = intSudle
+                    gobjSITZ.gintMax = int伝票数
                     If gobjSITZ.FncSIPRT_Insert配列() = True Then
                     Else
                         bool確定OK = False
@@ -1009,7 +1009,7 @@ Public Class mFrmH8423NE
 
         gobjCommDB.psbログ出力("仕入データ作成終了 <-- ")
 
-        strMessage = "登録件数　伝票合計: " & intSudle.ToString("#,0") & " 件 伝票明細数:" & intCounts.ToString("#,0") & " 件"
+        strMessage = "登録件数　伝票合計: " & int伝票数.ToString("#,0") & " 件 伝票明細数:" & intCounts.ToString("#,0") & " 件"
         gobjCommDB.psbログ出力(strMessage)
 
         gobjCommDB.psbログ出力("仕入データバックアップ開始 --> ")
@@ -1022,7 +1022,7 @@ Public Class mFrmH8423NE
             If Not gstr保存先(gstr保存先.Length - 1) = "\" Then
                 gstr保存先 = gstr保存先 + "\"
             End If
-            txt_Name = strFileName
+            strFilePath = strFileName
             ' Changes only this ByVal parameter; the form's strFileName keeps the full path.
             strFileName = System.IO.Path.GetFileName(strFileName)
             If Not System.IO.Directory.Exists(gstr保存先 & "backup") Then
@@ -1030,8 +1030,8 @@ Public Class mFrmH8423NE
             End If
             ' Backup names start with the copy time as yyyyMMdd_HHmmss_, which the pruning below
             ' parses.
-            System.IO.File.Copy(txt_Name, gstr保存先 & "backup\" & Format(Now, "yyyyMMdd_HHmmss_") & strFileName)
-            System.IO.File.Delete(txt_Name)
+            System.IO.File.Copy(strFilePath, gstr保存先 & "backup\" & Format(Now, "yyyyMMdd_HHmmss_") & strFileName)
+            System.IO.File.Delete(strFilePath)
 
 
             ' Matches only backups of files whose names begin with JR, searched in all subfolders.
@@ -1040,12 +1040,12 @@ Public Class mFrmH8423NE
             ' AddMonths clamps to the last day of a shorter month instead of rolling into the next
             ' one.
             Dim int3month As Integer = Format(Now.AddMonths(-3), "yyyyMMdd")
-            For txt_No = 0 To backupFiles.Length - 1
+            For intFile = 0 To backupFiles.Length - 1
                 ' A yyyyMMdd value compares correctly as an integer, so any file dated before the
                 ' cutoff is deleted. A name whose first eight characters are not digits throws and
                 ' stops the pruning at that file.
-                If CInt(System.IO.Path.GetFileName(backupFiles(txt_No)).Substring(0, 8)) < int3month Then
-                    System.IO.File.Delete(backupFiles(txt_No))
+                If CInt(System.IO.Path.GetFileName(backupFiles(intFile)).Substring(0, 8)) < int3month Then
+                    System.IO.File.Delete(backupFiles(intFile))
                 End If
             Next
         Catch ex As Exception
@@ -1055,7 +1055,7 @@ Public Class mFrmH8423NE
         ' The commit happens only if every lookup, sequence fetch and insert succeeded.
         If bool確定OK = True Then
             gobjSITZ.mtrnOracle.Commit()
-            If intEararFlag = 1 Then
+            If intErrorFlag = 1 Then
                 MsgBox(" 商品マスタが未登録のものがあります。ログを確認してください。")
                 gobjCommDB.psbログ出力("JX仕入取込処理が正常に終了しました。 商品マスタが未登録のものがあります。ログを確認してください。")
             Else
@@ -1206,13 +1206,13 @@ Public Class mFrmH8423NE
     'CSVデータを扱いやすいようにDataTable型のデータにする
 
 
-    Public Function CsvToTable2(ByVal d_FilePass As String, ByRef strHead As String) As DataTable
+    Public Function CsvToTable2(ByVal d_FilePath As String, ByRef strHead As String) As DataTable
         ' Parses the slip file into one DataTable row per "D" record and collects the "B" records
         ' in strHead for display. Every column except FLAG holds the raw text of its field.
         Dim dataTable As New DataTable()    'データテーブルオブジェクト
 
         Using fs As System.IO.FileStream = New System.IO.FileStream(
-            d_FilePass, System.IO.FileMode.Open, System.IO.FileAccess.Read)    '読込ファイル(バイト)
+            d_FilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)    '読込ファイル(バイト)
 
             'DATATableのヘッダを作成 
             dataTable.Columns.Add("DENP", GetType(String))            '伝票番号
@@ -1248,7 +1248,7 @@ Public Class mFrmH8423NE
             Dim strHdate As String = ""               '日付
             Dim strNdate As String = ""               '納品日
             Dim strSire As String = ""                '仕入先
-            Dim intFlaege As Integer = 0            'チェック用フラグ
+            Dim intFlag As Integer = 0            'チェック用フラグ
             Do While (True)
                 Dim intLength As Integer = fs.Read(byteData, 0, byteData.Length)
                 If intLength = 0 Then Exit Do
@@ -1273,7 +1273,7 @@ Public Class mFrmH8423NE
 
                     strNdate = "20" & strLine.Substring(33, 6)
                     strSire = strLine.Substring(39, 6)
-                    intFlaege = 1
+                    intFlag = 1
                     strHead = strHead & strLine & vbCrLf
 
                 ElseIf strLine.Substring(0, 1) = "D" Then
@@ -1296,9 +1296,9 @@ Public Class mFrmH8423NE
 
                     ' FLAG is 1 only on line "01" of a slip that follows a header. sub実行処理 counts
                     ' these flags to get the number of slips and size the total arrays. Detail
-                    ' rows before the first header get 0 because intFlaege starts at 0.
+                    ' rows before the first header get 0 because intFlag starts at 0.
                     If strLine.Substring(3, 2) = "01" Then
-                        rowData("FLAG") = intFlaege
+                        rowData("FLAG") = intFlag
                     Else
                         rowData("FLAG") = 0
                     End If
