@@ -131,39 +131,35 @@ Public Class mFrmH8423NE
         gintIni検索 = gobjCommDB.Xml初期設定.Xml検索
         gintIni処理店舗 = gobjCommDB.Xml初期設定.Xml処理店舗
 
-        Dim objSystm As clsSYSTM.mclsSYSTM = gobjSystm
-        objSystm.subシステム_Clear_All()
-        objSystm.mudtSYSTM(0).mintKAISYA = gintIni会社
+        gobjSystm.subシステム_Clear_All()
+        gobjSystm.mudtSYSTM(0).mintKAISYA = gintIni会社
 
-        If objSystm.fncシステム_get() = True Then
+        If gobjSystm.fncシステム_get() = True Then
             ' gint端数処理 selects how line amounts are rounded in sub実行処理: 0 truncates, 1 rounds half
             ' away from zero, 2 takes the ceiling, and any other value truncates.
-            gint端数処理 = objSystm.mudtSYSTM(0).mintHASU
+            gint端数処理 = gobjSystm.mudtSYSTM(0).mintHASU
             gintMAX伝票行 = 100
-            If 0 < objSystm.mudtSYSTM(0).mintSIDENGYO Then
-                gintMAX伝票行 = objSystm.mudtSYSTM(0).mintSIDENGYO
+            If 0 < gobjSystm.mudtSYSTM(0).mintSIDENGYO Then
+                gintMAX伝票行 = gobjSystm.mudtSYSTM(0).mintSIDENGYO
             End If
         Else
             MsgBox("システム設定の取得に失敗しました。")
             Application.Exit()
         End If
-        objSystm = Nothing
 
-        Dim objSNAME As clsSNAME.mclsSNAME = gobjSNAME
-        objSNAME.subその他名_Clear_All()
-        objSNAME.mudtSNAME(0).mintKAISYA = gintIni会社
+        gobjSNAME.subその他名_Clear_All()
+        gobjSNAME.mudtSNAME(0).mintKAISYA = gintIni会社
         ' Other-name record 381/1 supplies gstr保存先. It is used both as the file dialog's start
         ' folder and as the root of the backup folder.
-        objSNAME.mudtSNAME(0).mintMAIN = 381
-        objSNAME.mudtSNAME(0).mlngSUB = 1
-        If objSNAME.fncその他名_get() = True Then
-            gstr保存先 = objSNAME.mudtSNAME(0).mstrNM2
+        gobjSNAME.mudtSNAME(0).mintMAIN = 381
+        gobjSNAME.mudtSNAME(0).mlngSUB = 1
+        If gobjSNAME.fncその他名_get() = True Then
+            gstr保存先 = gobjSNAME.mudtSNAME(0).mstrNM2
 
         Else
             MsgBox("その他名マスタの取得に失敗しました。")
             Application.Exit()
         End If
-        objSNAME = Nothing
 
 
     End Sub
@@ -186,7 +182,7 @@ Public Class mFrmH8423NE
 
         CntFP.mcntFPintF_FUNC(0) = True
         CntFP.mcntFPintF_FUNC(F終了) = True
-        CntFP.mcntFPstrL_NAME(1) = "F1"
+        CntFP.mcntFPstrL_NAME(F終了) = "F1"
         CntFP.mcntFPstrB_NAME(F終了) = "終了"
         CntFP.mcntFPcolBColor(F終了) = Color.LightCoral
         CntFP.mcntFPcolFColor(F終了) = Color.Black
@@ -313,14 +309,12 @@ Public Class mFrmH8423NE
     Private Sub subTANTO_Get(ByVal blnCheck As Boolean)
 
         Dim lngTANTO As Long
-        Dim boo As Boolean
         mblnERR_On = True
         If mblnChk_Cancel = False Then
             lngTANTO = CLng(CntHP.mcntHP_NAME(8))
             gobjTanto.mintKAISYA = gintIni会社
             gobjTanto.mlngCD = lngTANTO
-            boo = gobjTanto.fncTANTO_Check()
-            If boo = True Then
+            If gobjTanto.fncTANTO_Check() = True Then
                 If blnCheck = False Then
                     Call subTANTO_OK(lngTANTO)
                 Else
@@ -360,13 +354,11 @@ Public Class mFrmH8423NE
 
         Dim bool確定OK As Boolean = True
         Dim objTAX As cls共通.mclsTAX
-        Dim int税 As Decimal
         Dim Result As System.Windows.Forms.DialogResult
         Dim int伝票No As Integer = 0
         Dim int税区分 As Integer
         Dim intHenkanKubun As Integer
 
-        Dim cmm As New OracleCommand
         gobjSyohn.mobjcommDB = gobjCommDB
         gobjSyohn.mcnnMate = gobjCommDB.mcnnMate
 
@@ -411,7 +403,6 @@ Public Class mFrmH8423NE
         Dim int明細エラーキー As Integer
         int明細エラーキー = -1
         Dim int行 As Integer = 0
-        int税 = 0
         Dim dec仕入個数 As Decimal = 0
         Dim dec仕入個数期間 As Decimal = 0
         Dim dec課税対象金額_500 As Decimal = 0
@@ -1097,8 +1088,6 @@ Public Class mFrmH8423NE
     ''' </summary>
     Private Function subCSV読込処理(ByRef strFileName As String) As Integer
 
-        Dim strIn As String = ""                            'ファイル読込単位
-        Dim lngFileDate As String = ""                      '取込データ取得行数
         Dim intIF As Integer = 0
         Dim strLine() As String = Nothing                   '配列作成  変更   20170109
 
@@ -1134,7 +1123,7 @@ Public Class mFrmH8423NE
                 ' 64 * 2 is the 128-byte record length. A file without line breaks is one long
                 ' line, so 1,280 bytes gives 10 records as the progress-bar maximum.
                 If strLine.Length > 0 Then
-                    intCount = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(strLine(0)) \ (64 * 2)
+                    intCount = encoding.GetByteCount(strLine(0)) \ (64 * 2)
                 End If
 
             Else
