@@ -221,12 +221,11 @@ Public Class mFrmH8423NE
 
         Call subTANTO_Get(False)
         CntHP.mcntHP_NAME(8) = (Format(glngIni担当者, "####0"))
-        Do While CLng(CntHP.mcntHP_NAME(8)) <= 0
-            Call subTANTO_Get(False)
+        If CLng(CntHP.mcntHP_NAME(8)) <= 0 Then
             ' Nothing on this screen changes the staff number, so it ends here as Load does.
             MsgBox("担当者が設定されていません。強制終了いたします。")
             End
-        Loop
+        End If
 
         CntHP.mcntHP_Disp()
 
